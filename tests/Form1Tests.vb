@@ -27,8 +27,8 @@ Public Class Form1Tests
         For Each open As Form In Application.OpenForms.Cast(Of Form).ToList()
             If open IsNot Window Then
                 ' Mono's message box keeps its text in this field; it draws it with no label.
-                Dim text = open.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                Dialogs.Add(CStr(text?.GetValue(open)))
+                Dim textField = open.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                Dialogs.Add(CStr(textField?.GetValue(open)))
                 open.Close()
             End If
         Next
