@@ -4,7 +4,6 @@ Public Class Form1
     ''' </summary>
     Private bDISts(15) As Byte
     Private bDOSts(15) As Byte
-    Private Index As Integer
     Private hDevice As IntPtr
     Private BaseAddr As UInt16
     Private Sub Button_ReadDI_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_ReadDI.Click
